@@ -1,0 +1,42 @@
+Imports System.Reflection
+Imports System.ComponentModel.Design
+Imports System.Windows.Forms
+
+''' <summary>
+''' Array editor for Markers/Symbols. Existing items can be edited, but their number is fixed.
+''' </summary>
+<DebuggerNonUserCode()>
+Public Class ElementArrayEditor : Inherits ArrayEditor
+
+	Public Sub New(ByVal arrayType As Type)
+		MyBase.New(arrayType)
+	End Sub
+
+	' Redesign the collection form
+	Protected Overrides Function CreateCollectionForm() As CollectionEditor.CollectionForm
+		Dim cform As CollectionEditor.CollectionForm = MyBase.CreateCollectionForm()
+
+		cform.StartPosition = FormStartPosition.CenterParent
+
+		' Remove "Add" and "Remove" buttons to control Markers/Symbols amount
+		Dim overArchingTableLayoutPanel As Control = cform.Controls("overArchingTableLayoutPanel")
+		overArchingTableLayoutPanel.Controls("addRemoveTableLayoutPanel").Enabled = False
+
+		' Show help text in the property grid
+		Dim f As FieldInfo = cform.[GetType]().GetField("propertyBrowser", BindingFlags.NonPublic Or BindingFlags.Instance)
+		If f IsNot Nothing Then
+			Dim p As PropertyGrid = DirectCast(f.GetValue(cform), PropertyGrid)
+			If p IsNot Nothing Then
+				p.HelpVisible = True
+			End If
+		End If
+
+		Return cform
+	End Function
+
+	' Allow to change multiple Markers/Symbols instance at once
+	Protected Overrides Function CanSelectMultipleInstances() As Boolean
+		Return True
+	End Function
+
+End Class
