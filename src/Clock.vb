@@ -649,6 +649,15 @@ Partial Public Class Clock
             OnTimeChanged(New EventArgs)
         End If
     End Sub
+    ''' <summary>
+    ''' The clock is the largest square that fits the control, at its top-left corner. Example: a
+    ''' 100 x 100 control gives a rect at 0,0 of 100 x 100 and a radius of 50.
+    ''' </summary>
+    Private Sub SetClockRectangle()
+        Dim size As Single = Math.Min(Me.Width, Me.Height)
+        _rect = New RectangleF(0, 0, size, size)
+        _radius = size / 2
+    End Sub
     Private Sub SetClockRegion()
         If (_borderStyle And BorderStyles.Round) <> 0 Then
             Dim circlePath As New GraphicsPath()

@@ -81,7 +81,7 @@ Partial Public Class Hand : Inherits Element
 			If Not [Enum].IsDefined(GetType(Global.AnalogClock.SmoothMode), value) Then Throw New System.ComponentModel.InvalidEnumArgumentException("smoothMode", CInt(value), GetType(Global.AnalogClock.SmoothMode))
 			If _smoothMode <> value Then
 				_smoothMode = value
-				OnPropertyChanged(New PropertyChangedEventArgs("SmoothingMode"))
+				OnPropertyChanged(New PropertyChangedEventArgs("SmoothMode"))
 			End If
 		End Set
 	End Property
@@ -364,6 +364,24 @@ Partial Public Class Hand : Inherits Element
 		End If
 
 		_basePath.CloseAllFigures()
+
+	End Sub
+
+	Private Sub ToPointed()
+
+		_basePath.Reset()
+
+		' Zero width or length leaves the path empty.
+		If _width = 0 OrElse PrimeLength = 0 Then Exit Sub
+
+		Dim pivot As PointF = Me.PivotalPoint
+		' A kite, Width wide at the pivot, pointed at the tip (PrimeLength up) and at the tail
+		' (TailLength down).
+		_basePath.AddPolygon(New PointF() { _
+			New PointF(pivot.X, pivot.Y - PrimeLength), _
+			New PointF(pivot.X + _width / 2, pivot.Y), _
+			New PointF(pivot.X, pivot.Y + TailLength), _
+			New PointF(pivot.X - _width / 2, pivot.Y)})
 
 	End Sub
 

@@ -96,7 +96,7 @@ Diagnostics.DebuggerNonUserCode()> _
         Set(ByVal Value As Boolean)
             If Not _upRight.Equals(Value) Then
                 _upRight = Value
-                OnPropertyChanged(New PropertyChangedEventArgs("UpRight"))
+                OnPropertyChanged(New PropertyChangedEventArgs("Upright"))
             End If
         End Set
     End Property
