@@ -36,7 +36,7 @@ Public Class Marker : Inherits Element
 
 #Region " Properties "
 
-	<Description("Indicates the element's width.")> _
+	<Description("Indicates the width of the pen that draws the element.")> _
 	Public Property Width() As Single
 		Get
 			Return _width
