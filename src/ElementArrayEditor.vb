@@ -20,7 +20,15 @@ Public Class ElementArrayEditor : Inherits ArrayEditor
 
 		' Remove "Add" and "Remove" buttons to control Markers/Symbols amount
 		Dim overArchingTableLayoutPanel As Control = cform.Controls("overArchingTableLayoutPanel")
-		overArchingTableLayoutPanel.Controls("addRemoveTableLayoutPanel").Enabled = False
+		If overArchingTableLayoutPanel IsNot Nothing Then
+			overArchingTableLayoutPanel.Controls("addRemoveTableLayoutPanel").Enabled = False
+		Else
+			' Mono's collection form holds its buttons in the fields doAdd and doRemove
+			For Each name As String In {"doAdd", "doRemove"}
+				Dim field As FieldInfo = cform.[GetType]().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+				DirectCast(field.GetValue(cform), Control).Enabled = False
+			Next
+		End If
 
 		' Show help text in the property grid
 		Dim f As FieldInfo = cform.[GetType]().GetField("propertyBrowser", BindingFlags.NonPublic Or BindingFlags.Instance)

@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.Design.Serialization
 Imports System.Drawing.Design
+Imports System.Windows.Forms.Design
 
 ''' <summary>
 ''' What a property grid or a form designer reads through TypeDescriptor, and Clock.GetPoint.
@@ -31,9 +32,20 @@ Public Class DesignerTests : Inherits ClockHost
 		Dim radius As PropertyDescriptor = TypeDescriptor.GetProperties(ShownClock.MinuteHand)("RelativeRadius")
 		radius.SetValue(ShownClock.MinuteHand, radius.Converter.ConvertFromString("40%"))
 		Assert.Equal(0.4F, ShownClock.MinuteHand.RelativeRadius)
+	End Sub
 
+	<Fact>
+	Public Sub ArrayEditorOpensTheArrayWithoutAddOrRemove()
+		Dim service As New EditorService With {.Instance = ShownClock}
 		For Each name As String In {"BigMarkers", "SmallMarkers", "Symbols"}
-			Assert.IsType(Of ElementArrayEditor)(TypeDescriptor.GetProperties(ShownClock)(name).GetEditor(GetType(UITypeEditor)))
+			Dim descriptor As PropertyDescriptor = TypeDescriptor.GetProperties(ShownClock)(name)
+			Dim items As Object = descriptor.GetValue(ShownClock)
+			Dim editor As UITypeEditor = DirectCast(descriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+			Assert.IsType(Of ElementArrayEditor)(editor)
+
+			descriptor.SetValue(ShownClock, editor.EditValue(service, service, items))
+			Assert.Equal(items.Length & " items, Add False, Remove False", service.Seen)
+			Assert.Same(items, descriptor.GetValue(ShownClock))
 		Next
 	End Sub
 
@@ -62,5 +74,38 @@ Public Class DesignerTests : Inherits ClockHost
 		Assert.Equal(New PointF(100, 50), Clock.GetPoint(start, Math.PI / 2, 50))
 		Assert.Equal(New PointF(150, 100), Clock.GetPoint(start, 0, 50))
 	End Sub
+
+	''' <summary>
+	''' Hands an editor its context and dialog service, as a property grid does. Its ShowDialog reads
+	''' the dialog's items and its Add and Remove buttons, and cancels.
+	''' </summary>
+	Private Class EditorService : Implements ITypeDescriptorContext, IWindowsFormsEditorService
+		Public Property Instance As Object Implements ITypeDescriptorContext.Instance
+		Public Seen As String
+
+		Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements IWindowsFormsEditorService.ShowDialog
+			Seen = dialog.Controls.OfType(Of ListBox)().Single().Items.Count & " items"
+			For Each b As Button In dialog.Controls.OfType(Of Button)().Where(Function(c) c.Text = "Add" OrElse c.Text = "Remove").OrderBy(Function(c) c.Text)
+				Seen &= ", " & b.Text & " " & b.Enabled
+			Next
+			Return DialogResult.Cancel
+		End Function
+
+		Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
+			Return If(serviceType Is GetType(IWindowsFormsEditorService), Me, Nothing)
+		End Function
+
+		Public ReadOnly Property Container As IContainer Implements ITypeDescriptorContext.Container
+		Public ReadOnly Property PropertyDescriptor As PropertyDescriptor Implements ITypeDescriptorContext.PropertyDescriptor
+		Public Function OnComponentChanging() As Boolean Implements ITypeDescriptorContext.OnComponentChanging
+			Return True
+		End Function
+		Public Sub OnComponentChanged() Implements ITypeDescriptorContext.OnComponentChanged
+		End Sub
+		Public Sub CloseDropDown() Implements IWindowsFormsEditorService.CloseDropDown
+		End Sub
+		Public Sub DropDownControl(ByVal control As Control) Implements IWindowsFormsEditorService.DropDownControl
+		End Sub
+	End Class
 
 End Class
