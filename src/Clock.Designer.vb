@@ -12,27 +12,33 @@ Partial Class Clock
                 _minuteHand.Dispose()
                 _secondHand.Dispose()
                 _centerPoint.Dispose()
-                For Each m As Marker In _smallMarkers
-                    RemoveHandler m.PropertyChanged, AddressOf Element_PropertyChanged
-                    RemoveHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
-                    RemoveHandler m.ElementPainting, AddressOf SmallMarkers_ElementPainting
-                    RemoveHandler m.ElementPainted, AddressOf SmallMarkers_ElementPainted
-                    m.Dispose()
-                Next
-                For Each m As Marker In _bigMarkers
-                    RemoveHandler m.PropertyChanged, AddressOf Element_PropertyChanged
-                    RemoveHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
-                    RemoveHandler m.ElementPainting, AddressOf BigMarkers_ElementPainting
-                    RemoveHandler m.ElementPainted, AddressOf BigMarkers_ElementPainted
-                    m.Dispose()
-                Next
-                For Each s As Symbol In _symbols
-                    RemoveHandler s.PropertyChanged, AddressOf Element_PropertyChanged
-                    RemoveHandler s.CustomSymbolPainting, AddressOf Symbols_ElementCustomPainting
-                    RemoveHandler s.ElementPainting, AddressOf Symbols_ElementPainting
-                    RemoveHandler s.ElementPainted, AddressOf Symbols_ElementPainted
-                    s.Dispose()
-                Next
+                If _smallMarkersInitalized Then
+                    For Each m As Marker In _smallMarkers
+                        RemoveHandler m.PropertyChanged, AddressOf Element_PropertyChanged
+                        RemoveHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
+                        RemoveHandler m.ElementPainting, AddressOf SmallMarkers_ElementPainting
+                        RemoveHandler m.ElementPainted, AddressOf SmallMarkers_ElementPainted
+                        m.Dispose()
+                    Next
+                End If
+                If _bigMarkersInitalized Then
+                    For Each m As Marker In _bigMarkers
+                        RemoveHandler m.PropertyChanged, AddressOf Element_PropertyChanged
+                        RemoveHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
+                        RemoveHandler m.ElementPainting, AddressOf BigMarkers_ElementPainting
+                        RemoveHandler m.ElementPainted, AddressOf BigMarkers_ElementPainted
+                        m.Dispose()
+                    Next
+                End If
+                If _symbolsInitalized Then
+                    For Each s As Symbol In _symbols
+                        RemoveHandler s.PropertyChanged, AddressOf Element_PropertyChanged
+                        RemoveHandler s.CustomSymbolPainting, AddressOf Symbols_ElementCustomPainting
+                        RemoveHandler s.ElementPainting, AddressOf Symbols_ElementPainting
+                        RemoveHandler s.ElementPainted, AddressOf Symbols_ElementPainted
+                        s.Dispose()
+                    Next
+                End If
                 components.Dispose()
             End If
         Finally

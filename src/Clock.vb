@@ -276,7 +276,7 @@ Partial Public Class Clock
     Private _symbolsInitalized As Boolean
     ''' <summary>
     ''' Each flag is set once its array is filled, either by Clock_Load or by the property setter.
-    ''' OnResize and Clock_Load test these flags.
+    ''' OnResize, Clock_Load and Dispose test these flags.
     ''' </summary>
     Private _bigMarkersInitalized As Boolean
     Private _smallMarkersInitalized As Boolean

@@ -92,6 +92,7 @@ Public Class EventTests : Inherits ClockHost
 		symbol.Color = Color.Red
 		Assert.Equal(0, reported)
 		Assert.Throws(Of ArgumentException)(Function() font.Height)
+		Call New Clock().Dispose()
 	End Sub
 
 End Class
