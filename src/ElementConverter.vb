@@ -20,8 +20,8 @@ Public Class ElementConverter : Inherits ExpandableObjectConverter
 			Throw New ArgumentNullException("destinationType")
 		End If
 
-		If destinationType Is GetType(String) Then
-			' Exact type match, so subclasses of Hand or Center get the base text.
+		If destinationType Is GetType(String) AndAlso value IsNot Nothing Then
+			' Exact type match, so subclasses of Hand or Center, and Nothing, get the base text.
 			If value.[GetType]() Is GetType(Hand) Then
 				Dim handElement As Hand = DirectCast(value, Hand)
 				Return "(" + handElement.Style.ToString() + ")"

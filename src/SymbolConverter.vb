@@ -25,8 +25,9 @@ Public Class SymbolConverter : Inherits ExpandableObjectConverter
         ByVal value As Object, ByVal destinationType As Type) _
         As Object
         If destinationType Is Nothing Then Throw New ArgumentNullException("destinationType")
-        ' The check needs the exact type, so subclasses of Symbol go to the base converter.
-        If value.GetType() Is GetType(Symbol) Then
+        ' The check needs the exact type, so subclasses of Symbol and Nothing go to the base
+        ' converter.
+        If value IsNot Nothing AndAlso value.GetType() Is GetType(Symbol) Then
             Dim c As Symbol = CType(value, Symbol)
             If destinationType Is GetType(InstanceDescriptor) Then
                 Dim ctor As ConstructorInfo

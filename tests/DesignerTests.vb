@@ -25,6 +25,8 @@ Public Class DesignerTests : Inherits ClockHost
 		Assert.Equal("(12)", ShownAs(ShownClock, "BigMarkers"))
 		Assert.Equal("(60)", ShownAs(ShownClock, "SmallMarkers"))
 		Assert.Equal("Symbol: {XII}", TypeDescriptor.GetConverter(ShownClock.Symbols(0)).ConvertToString(ShownClock.Symbols(0)))
+		Assert.Equal("", TypeDescriptor.GetConverter(GetType(Symbol)).ConvertToString(Nothing))
+		Assert.Equal("", TypeDescriptor.GetConverter(GetType(Hand)).ConvertToString(Nothing))
 		Assert.Equal("65%", ShownAs(ShownClock.HourHand, "RelativeRadius"))
 		Assert.Equal("20%", ShownAs(ShownClock.HourHand, "TailRelativeRadius"))
 		Assert.True(TypeDescriptor.GetConverter(ShownClock.HourHand.PaintAttributes).GetPropertiesSupported())
