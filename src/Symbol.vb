@@ -23,7 +23,7 @@ Diagnostics.DebuggerNonUserCode()> _
             Return _text
         End Get
         Set(ByVal Value As String)
-            If Not _text.Equals(Value) Then
+            If Not String.Equals(_text, Value) Then
                 _text = Value
                 OnPropertyChanged(New PropertyChangedEventArgs("Text"))
             End If

@@ -167,6 +167,7 @@ Public Class AppearanceTests : Inherits ClockHost
 			Sub() symbol.Offset = New Point(5, 5),
 			Sub() symbol.Font = New Font(FontFamily.GenericSansSerif, 14))
 		Assert.Equal("III", symbol.Text)
+		AssertEachChangesTheDrawing(Sub() symbol.Text = Nothing, Sub() symbol.Text = "3")
 
 		' libgdiplus draws text alike under every hint, so the hint is read while the symbol paints.
 		Dim hints As New List(Of TextRenderingHint)
