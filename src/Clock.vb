@@ -350,11 +350,10 @@ Partial Public Class Clock
             If value.Length <> 12 Then
                 Throw New ArgumentOutOfRangeException("bigMarkers", value, "The clock must have 12 big-markers!")
             End If
-            ' Handlers are attached only on the first assignment, or when element 0 is not the
-            ' same instance as in the current array. Assigning the same array again therefore does
-            ' not subscribe twice. Assigning before Load sets the flag, and Clock_Load then keeps
-            ' this array.
-            If Not _bigMarkersInitalized OrElse _bigMarkers(0) IsNot value(0) Then
+            ' Handlers are attached only to the elements that the current array does not hold, so
+            ' assigning the same array or the same markers again does not subscribe twice.
+            ' Assigning before Load sets the flag, and Clock_Load then keeps this array.
+            If Not _bigMarkersInitalized OrElse _bigMarkers IsNot value Then
                 InitalizeBigMarkers(value)
                 _bigMarkersInitalized = True
             End If
@@ -382,9 +381,9 @@ Partial Public Class Clock
             If value.Length <> 60 Then
                 Throw New ArgumentOutOfRangeException("smallMarkers", value, "The clock must have 60 small-markers!")
             End If
-            ' Same rule as BigMarkers: the check compares only element 0 by reference, and an
-            ' assignment before Load stops Clock_Load from building the 60 defaults.
-            If Not _smallMarkersInitalized OrElse _smallMarkers(0) IsNot value(0) Then
+            ' Same rule as BigMarkers: only new elements get handlers, and an assignment before
+            ' Load stops Clock_Load from building the 60 defaults.
+            If Not _smallMarkersInitalized OrElse _smallMarkers IsNot value Then
                 InitalizeSmallMarkers(value)
                 _smallMarkersInitalized = True
             End If
@@ -411,9 +410,9 @@ Partial Public Class Clock
             If value.Length <> 12 Then
                 Throw New ArgumentOutOfRangeException("symbols", value, "The clock must have 12 symbols!")
             End If
-            ' Same rule as BigMarkers: the check compares only element 0 by reference, and an
-            ' assignment before Load stops Clock_Load from building the 12 default symbols.
-            If Not _symbolsInitalized OrElse _symbols(0) IsNot value(0) Then
+            ' Same rule as BigMarkers: only new elements get handlers, and an assignment before
+            ' Load stops Clock_Load from building the 12 default symbols.
+            If Not _symbolsInitalized OrElse _symbols IsNot value Then
                 InitalizeSymbols(value)
                 _symbolsInitalized = True
             End If
@@ -685,11 +684,12 @@ Partial Public Class Clock
 
     ''' <summary>
     ''' Array elements cannot be WithEvents fields, so their events are wired here by hand, and
-    ''' Dispose removes the same four handlers. A Nothing element throws NullReferenceException
-    ''' before the array is stored.
+    ''' Dispose removes the same four handlers. Elements already in the current array are skipped.
+    ''' A Nothing element throws NullReferenceException before the array is stored.
     ''' </summary>
     Private Sub InitalizeBigMarkers(ByVal markerArray() As Marker)
         For Each m As Marker In markerArray
+            If _bigMarkersInitalized AndAlso Array.IndexOf(_bigMarkers, m) >= 0 Then Continue For
             AddHandler m.PropertyChanged, AddressOf Element_PropertyChanged
             AddHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
             AddHandler m.ElementPainting, AddressOf BigMarkers_ElementPainting
@@ -700,6 +700,7 @@ Partial Public Class Clock
 
     Private Sub InitalizeSmallMarkers(ByVal markerArray() As Marker)
         For Each m As Marker In markerArray
+            If _smallMarkersInitalized AndAlso Array.IndexOf(_smallMarkers, m) >= 0 Then Continue For
             AddHandler m.PropertyChanged, AddressOf Element_PropertyChanged
             AddHandler m.CustomElementRequest, AddressOf Elements_CustomElementRequest
             AddHandler m.ElementPainting, AddressOf SmallMarkers_ElementPainting
@@ -713,6 +714,7 @@ Partial Public Class Clock
     ''' </summary>
     Private Sub InitalizeSymbols(ByVal symbolArray() As Symbol)
         For Each m As Symbol In symbolArray
+            If _symbolsInitalized AndAlso Array.IndexOf(_symbols, m) >= 0 Then Continue For
             AddHandler m.PropertyChanged, AddressOf Element_PropertyChanged
             AddHandler m.CustomSymbolPainting, AddressOf Symbols_ElementCustomPainting
             AddHandler m.ElementPainting, AddressOf Symbols_ElementPainting
