@@ -532,22 +532,20 @@ Partial Public Class Clock
             Return UpdateTimer.Interval
         End Get
         Set(ByVal value As Integer)
-            If value > 100 OrElse value < 1 Then
-                If Math.IEEERemainder(100, value) <> 0 Then
-                    Dim b As New StringBuilder
-                    b.AppendLine("The value should be in the range 1 to 100 and must divide 100 without a remainder.")
-                    b.AppendLine("Example:")
-                    b.AppendLine("1")
-                    b.AppendLine("2")
-                    b.AppendLine("4")
-                    b.AppendLine("5")
-                    b.AppendLine("10")
-                    b.AppendLine("20")
-                    b.AppendLine("25")
-                    b.AppendLine("50")
-                    b.AppendLine("100")
-                    Throw New ArgumentOutOfRangeException("updateFrequency", value, b.ToString())
-                End If
+            If value > 100 OrElse value < 1 OrElse Math.IEEERemainder(100, value) <> 0 Then
+                Dim b As New StringBuilder
+                b.AppendLine("The value should be in the range 1 to 100 and must divide 100 without a remainder.")
+                b.AppendLine("Example:")
+                b.AppendLine("1")
+                b.AppendLine("2")
+                b.AppendLine("4")
+                b.AppendLine("5")
+                b.AppendLine("10")
+                b.AppendLine("20")
+                b.AppendLine("25")
+                b.AppendLine("50")
+                b.AppendLine("100")
+                Throw New ArgumentOutOfRangeException("updateFrequency", value, b.ToString())
             End If
             ' UpdateFrequencyChanged is raised on every assignment, even when the interval did not
             ' change, unlike the other setters.

@@ -65,7 +65,7 @@ Public MustInherit Class Element : Implements IDisposable
 			' Notification is raised only when the value really differs, so listeners are not
 			' triggered by repeated sets.
 			If _clockRadius <> value Then
-				If Radius < 0 Then Throw New ArgumentOutOfRangeException("clockRadius", value, _
+				If value < 0 Then Throw New ArgumentOutOfRangeException("clockRadius", value, _
 					"The clock's radius must be a positive number.")
 				_clockRadius = value
 				OnPropertyChanged(New PropertyChangedEventArgs("ClockRadius"))
@@ -181,7 +181,7 @@ Public MustInherit Class Element : Implements IDisposable
 			If disposing Then
 				' Dispose tag
 				If _tag IsNot Nothing AndAlso _tag.GetType().GetInterface("IDisposable") IsNot Nothing Then
-					Dim disposeMethod As MethodInfo = _tag.GetType().GetMethod("Dispose")
+					Dim disposeMethod As MethodInfo = GetType(IDisposable).GetMethod("Dispose")
 					disposeMethod.Invoke(_tag, Nothing)
 				End If
 			End If

@@ -159,7 +159,7 @@ Public Enum BorderStyles
     ''' <summary>
     ''' Round round fixed single borders.
     ''' </summary>
-    RoundFixedSingle = 5
+    RoundFixedSingle = 3
     ''' <summary>
     ''' Fixed single round frame borders.
     ''' </summary>

@@ -193,7 +193,8 @@ Diagnostics.DebuggerNonUserCode()> _
     Public Sub New(ByVal name As String, ByVal clockRadius As Single, ByVal relativeRadius As Single, _
     ByVal angle As Single, ByVal index As Integer, ByVal offset As Point)
         ' The index also picks the default text here, so it must be 0 to 11.
-        Me.New(name, angle, numerics(index), New Font("Engravers MT", 9.75!, FontStyle.Bold), Color.Black, _
+        ' Nothing makes the other constructor create the default font itself.
+        Me.New(name, angle, numerics(index), Nothing, Color.Black, _
         offset, index, True, True, SymbolStyle.Numeric, clockRadius, relativeRadius, TextRenderingHint.SystemDefault, Nothing)
     End Sub
 

@@ -34,7 +34,7 @@ Public Class AppearanceTests : Inherits ClockHost
 		Assert.NotEqual(Color.Red.ToArgb(), picture.GetPixel(0, 0).ToArgb())
 		Assert.InRange(Count(picture, Color.Red), 400, 900)
 
-		Assert.Throws(Of InvalidEnumArgumentException)(Sub() ShownClock.BorderStyle = CType(3, BorderStyles))
+		Assert.Throws(Of InvalidEnumArgumentException)(Sub() ShownClock.BorderStyle = CType(7, BorderStyles))
 		Assert.Equal({"FrameColor", "BorderStyle", "BorderStyle", "BorderStyle"}, raised)
 	End Sub
 
