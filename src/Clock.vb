@@ -711,12 +711,12 @@ Partial Public Class Clock
     ''' Unlike the marker versions, this builds no base path.
     ''' </summary>
     Private Sub InitalizeSymbols(ByVal symbolArray() As Symbol)
-        For Each m As Symbol In symbolArray
-            If _symbolsInitalized AndAlso Array.IndexOf(_symbols, m) >= 0 Then Continue For
-            AddHandler m.PropertyChanged, AddressOf Element_PropertyChanged
-            AddHandler m.CustomSymbolPainting, AddressOf Symbols_ElementCustomPainting
-            AddHandler m.ElementPainting, AddressOf Symbols_ElementPainting
-            AddHandler m.ElementPainted, AddressOf Symbols_ElementPainted
+        For Each s As Symbol In symbolArray
+            If _symbolsInitalized AndAlso Array.IndexOf(_symbols, s) >= 0 Then Continue For
+            AddHandler s.PropertyChanged, AddressOf Element_PropertyChanged
+            AddHandler s.CustomSymbolPainting, AddressOf Symbols_ElementCustomPainting
+            AddHandler s.ElementPainting, AddressOf Symbols_ElementPainting
+            AddHandler s.ElementPainted, AddressOf Symbols_ElementPainted
         Next
     End Sub
 
@@ -786,7 +786,7 @@ Partial Public Class Clock
         UpdateTime()
     End Sub
 
-    Private Sub Clock1_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
+    Private Sub Clock_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
         ' Disabling the control stops the clock and enabling it restarts it. A Running value set
         ' by hand is overridden at the next Enabled change.
         Me.Running = Me.Enabled
@@ -887,8 +887,8 @@ Partial Public Class Clock
             m.Paint(e)
         Next
         OnBigMarkersPainted(e)
-        For Each m As Symbol In _symbols
-            m.Paint(e)
+        For Each s As Symbol In _symbols
+            s.Paint(e)
         Next
         OnSymbolsPainted(e)
         _hourHand.Paint(e)
@@ -923,8 +923,8 @@ Partial Public Class Clock
             Next
         End If
         If _symbolsInitalized Then
-            For Each m As Symbol In _symbols
-                m.ClockRadius = _radius
+            For Each s As Symbol In _symbols
+                s.ClockRadius = _radius
             Next
         End If
     End Sub
