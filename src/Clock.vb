@@ -23,8 +23,7 @@ Partial Public Class Clock
         Dim y As Single = CSng(startPoint.Y - Math.Sin(angle) * radius)
         Dim x As Single = CSng(startPoint.X + Math.Cos(angle) * radius)
 
-        Dim result As PointF = New PointF(x, y)
-        Return result
+        Return New PointF(x, y)
     End Function
 
 #Region "Events (23)"
@@ -427,7 +426,7 @@ Partial Public Class Clock
     ''' </summary>
     <Category("Behavior")> _
     <Bindable(True)> _
-    <DefaultValue(GetType([TimeSpan]), "00:00:00")> _
+    <DefaultValue(GetType(TimeSpan), "00:00:00")> _
     <RefreshProperties(RefreshProperties.Repaint)> _
     <Description("Indicates the clock's Coordinated Universal Time (UTC) offset.")> _
     Public Property UtcOffset() As TimeSpan

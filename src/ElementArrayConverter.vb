@@ -22,10 +22,10 @@ Public Class ElementArrayConverter : Inherits TypeConverter
 
 		If destinationType Is GetType(String) Then
 			' Exact type match only. Arrays of any other element type use the base text.
-			If value.[GetType]() Is GetType(Marker()) Then
+			If value.GetType() Is GetType(Marker()) Then
 				Dim markers As Marker() = CType(value, Marker())
 				Return "(" & markers.Length & ")"
-			ElseIf value.[GetType]() Is GetType(Symbol()) Then
+			ElseIf value.GetType() Is GetType(Symbol()) Then
 				Dim symbols As Symbol() = CType(value, Symbol())
 				Return "(" & symbols.Length & ")"
 			End If

@@ -25,13 +25,13 @@ Public Class ElementArrayEditor : Inherits ArrayEditor
 		Else
 			' Mono's collection form holds its buttons in the fields doAdd and doRemove
 			For Each name As String In {"doAdd", "doRemove"}
-				Dim field As FieldInfo = cform.[GetType]().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+				Dim field As FieldInfo = cform.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
 				DirectCast(field.GetValue(cform), Control).Enabled = False
 			Next
 		End If
 
 		' Show help text in the property grid
-		Dim f As FieldInfo = cform.[GetType]().GetField("propertyBrowser", BindingFlags.NonPublic Or BindingFlags.Instance)
+		Dim f As FieldInfo = cform.GetType().GetField("propertyBrowser", BindingFlags.NonPublic Or BindingFlags.Instance)
 		If f IsNot Nothing Then
 			Dim p As PropertyGrid = DirectCast(f.GetValue(cform), PropertyGrid)
 			If p IsNot Nothing Then

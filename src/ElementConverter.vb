@@ -22,10 +22,10 @@ Public Class ElementConverter : Inherits ExpandableObjectConverter
 
 		If destinationType Is GetType(String) AndAlso value IsNot Nothing Then
 			' Exact type match, so subclasses of Hand or Center, and Nothing, get the base text.
-			If value.[GetType]() Is GetType(Hand) Then
+			If value.GetType() Is GetType(Hand) Then
 				Dim handElement As Hand = DirectCast(value, Hand)
 				Return "(" + handElement.Style.ToString() + ")"
-			ElseIf value.[GetType]() Is GetType(Center) Then
+			ElseIf value.GetType() Is GetType(Center) Then
 				Dim centerElement As Center = DirectCast(value, Center)
 				Return "(" + centerElement.Style.ToString() + ")"
 			End If

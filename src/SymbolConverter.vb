@@ -30,11 +30,9 @@ Public Class SymbolConverter : Inherits ExpandableObjectConverter
         If value IsNot Nothing AndAlso value.GetType() Is GetType(Symbol) Then
             Dim c As Symbol = CType(value, Symbol)
             If destinationType Is GetType(InstanceDescriptor) Then
-                Dim ctor As ConstructorInfo
-                Dim id As InstanceDescriptor = Nothing
                 ' If this type list stops matching a constructor, ctor is Nothing and
                 ' conversion falls through to the base converter.
-                ctor = GetType(Symbol).GetConstructor(New Type() {GetType(String), _
+                Dim ctor As ConstructorInfo = GetType(Symbol).GetConstructor(New Type() {GetType(String), _
                 GetType(Single), GetType(String), GetType(Font), GetType(Color), _
                 GetType(Point), GetType(Integer), GetType(Boolean), GetType(Boolean), _
                 GetType(SymbolStyle), GetType(Single), GetType(Single), _
@@ -42,11 +40,10 @@ Public Class SymbolConverter : Inherits ExpandableObjectConverter
                 If ctor IsNot Nothing Then
                     ' The values must follow the constructor's parameter order. True marks the
                     ' descriptor complete, so no separate property assignments are emitted.
-                    id = New InstanceDescriptor(ctor, New Object() {c.Name, _
+                    Return New InstanceDescriptor(ctor, New Object() {c.Name, _
                     c.Angle, c.Text, c.Font, c.Color, c.Offset, c.Index, c.Visible, _
                     c.Upright, c.Style, c.ClockRadius, c.RelativeRadius, c.Rendering, c.Tag}, True)
                 End If
-                If id IsNot Nothing Then Return id
             End If
             If destinationType Is GetType(String) Then
                 ' For example, a Classic symbol at index 0 shows as "Symbol: {XII}".
