@@ -1,4 +1,4 @@
-Imports System.ComponentModel, System.Reflection, System.ComponentModel.Design
+Imports System.ComponentModel, System.ComponentModel.Design
 
 ''' <summary>
 ''' Base for clock elements. Sizes are relative to the clock: Radius is the clock radius times
@@ -180,10 +180,7 @@ Public MustInherit Class Element : Implements IDisposable
 		If Not Me.disposedValue Then
 			If disposing Then
 				' Dispose tag
-				If _tag IsNot Nothing AndAlso _tag.GetType().GetInterface("IDisposable") IsNot Nothing Then
-					Dim disposeMethod As MethodInfo = GetType(IDisposable).GetMethod("Dispose")
-					disposeMethod.Invoke(_tag, Nothing)
-				End If
+				If TypeOf _tag Is IDisposable Then DirectCast(_tag, IDisposable).Dispose()
 			End If
 		End If
 		' Set even when disposing is False, so later Dispose calls do nothing.
