@@ -36,7 +36,7 @@ Public Enum MarkerStyle
     ''' </summary>
     Triangle
     ''' <summary>
-    ''' Use this value if you handle the 'CustomMarkerPainting' event.
+    ''' Use this value if you handle the 'CustomElementRequest' event.
     ''' </summary>
     Custom
 End Enum
@@ -54,7 +54,7 @@ Public Enum HandStyle
     ''' </summary>
     Pointed
     ''' <summary>
-    ''' Use this style if you handle the 'CustomHandPainting' event.
+    ''' Use this style if you handle the 'CustomElementRequest' event.
     ''' </summary>
     Custom
 End Enum
@@ -76,7 +76,7 @@ Public Enum CenterStyle
     ''' </summary>
     Octagon
     ''' <summary>
-    ''' Use this style if you handle the 'CustomCenterPainting' event.
+    ''' Use this style if you handle the 'CustomElementRequest' event.
     ''' </summary>
     Custom
 End Enum
@@ -157,7 +157,7 @@ Public Enum BorderStyles
     ''' </summary>
     RoundFrame = 4
     ''' <summary>
-    ''' Round round fixed single borders.
+    ''' Round fixed single borders.
     ''' </summary>
     RoundFixedSingle = 3
     ''' <summary>
